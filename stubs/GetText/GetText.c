@@ -132,13 +132,14 @@ int GetAccLocation(int x, int y, ACC_RECT *lpRec)
 {
     char *f[FIELDS];
     char *line = element_at(x, y, f);
+    int found = line != NULL;
 
     lpRec->pxLeft = line ? number(f[LEFT]) : 0;
     lpRec->pxTop = line ? number(f[TOP]) : 0;
     lpRec->pxRight = line ? number(f[RIGHT]) : 0;
     lpRec->pxBottom = line ? number(f[BOTTOM]) : 0;
     free(line);
-    return line != NULL;
+    return found;
 }
 
 int GetAccRoleText(int Role, char *lpString, int nMaxCount)
