@@ -9,7 +9,8 @@ Module mdExample
         Dim Role As Integer = GetAccNum(x, y, GS_ACC_NUM_ROLE)
         Dim Location As New ACC_RECT
 
-        Console.WriteLine("Name: " & MyGetText(x, y))
+        Console.WriteLine("Text: " & MyGetText(x, y))
+        Console.WriteLine("Name: " & MyGetAccInfo(x, y, GS_ACC_INFO_NAME))
         Console.WriteLine("Value: " & MyGetAccInfo(x, y, GS_ACC_INFO_VALUE))
         Console.WriteLine("Description: " & MyGetAccInfo(x, y, GS_ACC_INFO_DESCRIPTION))
         Console.WriteLine("Default action: " & MyGetAccInfo(x, y, GS_ACC_INFO_DEFAULTACTION))

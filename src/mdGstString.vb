@@ -162,9 +162,16 @@ Module mdGstString
     End Structure
 
     Public Function MyGetText(ByRef x As Integer, ByRef y As Integer) As String
-        ' This reads the accessible name through GetAccInfo, not the GetText export, so it returns
-        ' the same as MyGetAccInfo(x, y, GS_ACC_INFO_NAME).
-        Return MyGetAccInfo(x, y, GS_ACC_INFO_NAME)
+        Dim RetVal As Integer
+        ' This uses a 4096-character buffer, as in MyGetFullText.
+        Dim Caption As New VB6.FixedLengthString(STATE_SYSTEM_FLOATING)
+        Const nMaxCount = STATE_SYSTEM_FLOATING
+
+        MyGetText = ""
+
+        RetVal = GetText(x, y, Caption.Value, nMaxCount)
+
+        MyGetText = Strings.Left(Caption.Value, InStr(Caption.Value, Chr(0)) - 1)
     End Function
 
     Public Function MyGetFullText(ByRef x As Integer, ByRef y As Integer) As String

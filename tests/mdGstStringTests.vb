@@ -24,7 +24,8 @@ Public Class mdGstStringTests
     End Sub
 
     <Fact>
-    Public Sub MyGetTextGivesTheTopmostName()
+    Public Sub MyGetTextGivesTheTopmostText()
+        Assert.Equal("Notes", MyGetText(15, 15))
         Assert.Equal("Save", MyGetText(30, 60))
         Assert.Equal("Window", MyGetText(300, 200))
         Assert.Equal("", MyGetText(500, 500))
