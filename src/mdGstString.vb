@@ -13,11 +13,11 @@ Module mdGstString
    Public Const GS_ACC_INFO_DEFAULTACTION = 4
 
     ' MS Active Accessibility Numerical Object Information Items
-    Public Const GS_ACC_NUM_ROLE = 1
     ''' <summary>
     ''' Item codes for the item argument of GetAccNum. They reuse the numbers of the GetAccInfo
     ''' codes above, so pass each set only to its own function.
     ''' </summary>
+    Public Const GS_ACC_NUM_ROLE = 1
     Public Const GS_ACC_NUM_STATE = 2
     Public Const GS_ACC_NUM_CHILDCOUNT = 3
     Public Const GS_ACC_NUM_LOCATION = 4
@@ -26,11 +26,11 @@ Module mdGstString
    '-------------------- MSAA 役割 for Visual Basic --------------------
 
     ' MS AA Object's Role
-    Private Const ROLE_SYSTEM_TITLEBAR = &H1
     ''' <summary>
     ''' These role ids use the same numbers as the MSAA ROLE_SYSTEM_* values, so keep them
     ''' unchanged.
     ''' </summary>
+    Private Const ROLE_SYSTEM_TITLEBAR = &H1
     Private Const ROLE_SYSTEM_MENUBAR = &H2
     Private Const ROLE_SYSTEM_SCROLLBAR = &H3
     Private Const ROLE_SYSTEM_GRIP = &H4
@@ -97,11 +97,11 @@ Module mdGstString
     '-------------------- MSAA 状態 for Visual Basic --------------------
 
     ' MS AA Object's State
-    Private Const STATE_SYSTEM_NORMAL = &H0
     ''' <summary>
     ''' Each state value is a single-bit flag, combined with Or and tested with And.
     ''' STATE_SYSTEM_NORMAL is zero, so an And test can never detect it.
     ''' </summary>
+    Private Const STATE_SYSTEM_NORMAL = &H0
     Private Const STATE_SYSTEM_UNAVAILABLE = &H1
     Private Const STATE_SYSTEM_SELECTED = &H2
     Private Const STATE_SYSTEM_FOCUSED = &H4
